@@ -1,4 +1,4 @@
-<%@ page language="VB" autoeventwireup="false" inherits="EMR_TabularLabResult, App_Web_tabularlabresult.aspx.24f97c27" %>
+<%@ page language="VB" autoeventwireup="false" inherits="EMR_TabularLabResult, App" %>
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 <html>
 <head><title>
