@@ -260,6 +260,8 @@ Partial Class EMR_TabularLabResult
                     Bold = ""
                     Sres = ""
                     If Not IsNothing(Dr) Then
+                        Bold = Dr("TSN_FROM_NORM").ToString
+                        Sres = Dr("TSN_TO_NORM").ToString
                         Result = Dr("Result").ToString
                         If Result.IndexOf("%") > 0 Then
                             sbheader.AppendLine("<td align='center'>" & Result & "</td>")
@@ -447,12 +449,12 @@ Partial Class EMR_TabularLabResult
                     For Cnt = 0 To IsYear.Length - 1
                         If IsYear(Cnt) = Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then
                             gen.ConvertToDate(Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)), ResDate, "dd/MM/yyyy hh:mm:ss tt")
-                            Dim LabDetails As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND pd_code='" & arrayPdcode(HI) & "' and tsn_from_norm<>0 and result='" & Dr.Item("Result") & "'")).FirstOrDefault
+                            Dim LabDetails As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_from_norm<>0 and result='" & Dr.Item("Result") & "'")).FirstOrDefault
                             If Not IsNothing(LabDetails) Then
                                 PREVALLUE = LabDetails("tsn_from_norm").ToString
                             End If
 
-                            Dim LabDetailsTo As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND pd_code='" & arrayPdcode(HI) & "' and tsn_to_norm<>0 and result='" & Dr.Item("Result") & "'")).FirstOrDefault
+                            Dim LabDetailsTo As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_to_norm<>0 and result='" & Dr.Item("Result") & "'")).FirstOrDefault
                             If Not IsNothing(LabDetailsTo) Then
                                 PREVALLUE1 = LabDetailsTo("tsn_to_norm").ToString
                             End If
