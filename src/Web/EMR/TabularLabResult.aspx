@@ -36,6 +36,10 @@
 
     <link href="../Styles/Style.css" rel="stylesheet" type="text/css" />
 
+    <link href="../Scripts/jquery-ui.min.css" rel="stylesheet" type="text/css" />
+    <link href="../Scripts/jquery.dataTables.min.css" rel="stylesheet" type="text/css" />
+    <script src="../Scripts/jquery-ui.min.js" type="text/javascript"></script>
+    <script src="../Scripts/jquery.dataTables.min.js" type="text/javascript"></script>
     <script src="Scripts/TabularLabResult.js" type="text/javascript"></script>
     <link href="../EMR/Styles/TabularLabResult.css" rel="stylesheet" type="text/css" />
     <script type="text/javascript" src="../Scripts/PopupVal.js"></script>
