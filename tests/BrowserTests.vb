@@ -5,10 +5,9 @@ Public Class BrowserTests
 
     Private Shared Function DumpDom(ByVal pageUrl As String) As String
         Dim profile As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
-        Dim signIn As String = Site.BaseUrl & "SignIn.ashx?UserCode=U1&UserName=Doctor&HoCode=H1&ReturnUrl=" & Uri.EscapeDataString("/" & pageUrl)
         Dim start As New ProcessStartInfo("/usr/bin/chromium",
             "--headless --no-sandbox --disable-gpu --disable-quic --no-first-run --disable-background-networking " &
-            $"--disable-component-update --disable-sync --user-data-dir={profile} --virtual-time-budget=5000 --dump-dom ""{signIn}""") With {
+            $"--disable-component-update --disable-sync --user-data-dir={profile} --virtual-time-budget=5000 --dump-dom ""{Site.SignInUrl(pageUrl)}""") With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         Using chromium As Process = Process.Start(start)
             chromium.BeginErrorReadLine()

@@ -58,9 +58,14 @@ Public Module Site
         Return client.GetStringAsync(url).Result
     End Function
 
+    ''' <summary>The stand-in sign-in's address, redirecting to returnUrl.</summary>
+    Public Function SignInUrl(ByVal returnUrl As String) As String
+        Return BaseUrl & "SignIn.ashx?UserCode=U1&UserName=Doctor&HoCode=H1&ReturnUrl=" & Uri.EscapeDataString("/" & returnUrl)
+    End Function
+
     ''' <summary>Signs in through the stand-in sign-in and returns the page it redirects to.</summary>
     Public Function SignIn(ByVal client As HttpClient, ByVal returnUrl As String) As String
-        Return GetText(client, "SignIn.ashx?UserCode=U1&UserName=Doctor&HoCode=H1&ReturnUrl=" & Uri.EscapeDataString("/" & returnUrl))
+        Return GetText(client, SignInUrl(returnUrl))
     End Function
 
     ''' <summary>BtnShow's partial postback, as the browser sends it, from the page at that address.</summary>
