@@ -164,12 +164,12 @@ Partial Class EMR_TabularLabResult
 
                 sbheader.AppendLine("<td id='hdnPdDesc" & HI & "' style='width:200px;cursor ointer;white-space:normal;word-break: break-word;' >")
 
-                If Not IsDBNull(LabDetails("doc_name")) Then
+                If Not IsNothing(LabDetails) AndAlso Not IsDBNull(LabDetails("doc_name")) Then
                     sbheader.AppendLine("<label>" & ArryIsMonth(HI) & "</label></br><span id='spnviewstatus" & HI & "' style='color:red;'>" & "(Viewed by Dr." & LabDetails("doc_name") & " )</span>")
                 Else
                     sbheader.AppendLine("<label>" & ArryIsMonth(HI) & " </label></br><span id='spnviewstatus" & HI & "' style='color:red;'></span>")
                 End If
-                sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & ArryIsMonth(HI) & "'/></td>")
+                sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(ArryIsMonth(HI)) & "'/></td>")
                 DtLabNormal = New DataTable
                 Dim objLab As New LabResultBLL
                 For Cnt = 0 To IsYear.Length - 1
@@ -185,7 +185,7 @@ Partial Class EMR_TabularLabResult
                         Else
                             sbheader.AppendLine("<td>")
                         End If
-                        sbheader.AppendLine("<input type='hidden' id='hdnBMCSlno" & HI & "' value='" & LabDetails2("BMC_SLNO").ToString & "'/> <input type='hidden' id='hdnBMCcount" & HI & "' value='" & LabDetails2("BMC_CNT").ToString & "'/> <input type='hidden' id='hdnMainPdCode" & HI & "' value='" & LabDetails2("PD_CODE").ToString & "'/></td>")
+                        sbheader.AppendLine("<input type='hidden' id='hdnBMCSlno" & HI & "' value='" & LabDetails2?("BMC_SLNO")?.ToString & "'/> <input type='hidden' id='hdnBMCcount" & HI & "' value='" & LabDetails2?("BMC_CNT")?.ToString & "'/> <input type='hidden' id='hdnMainPdCode" & HI & "' value='" & LabDetails2?("PD_CODE")?.ToString & "'/></td>")
 
                         If Not IsNothing(LabDetails1) Then
                             If LabDetails1("PDC_REPTYPE") = "I" Then
@@ -267,9 +267,9 @@ Partial Class EMR_TabularLabResult
                             sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                         Else
                             If Val(Result) < Val(Bold) Or Val(Result) > Val(Sres) Then
-                                sbheader.AppendLine("<td align='center' style='color: Red'>" & Val(Result) & "</td>")
+                                sbheader.AppendLine("<td align='center' style='color: Red'>" & Result & "</td>")
                             Else
-                                sbheader.AppendLine("<td align='center'>" & Val(Result) & "</td>")
+                                sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                             End If
                         End If
                         SetHead = IsYear(Cnt)
@@ -298,6 +298,7 @@ Partial Class EMR_TabularLabResult
             DivTable.InnerHtml = sbheader.ToString
         Catch ex As Exception
             gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            RunScript(" ShowError('Error', 'The lab results could not be shown');", True)
         End Try
 
     End Sub
@@ -371,7 +372,7 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("<th style='background-color: #BDBDBD;color: black;text-align: center;' colspan='2'>Test </th>")
             sbheader.AppendLine("<th  colspan='2' style='background-color: #BDBDBD;color: black;text-align: center;'> Year  </th>")
             For HI = 0 To IsYear.Length - 1
-                IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("MMM - d hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+                IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("MMM - d", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
                 If Request("tblsize") = "min" Then
                     sbheader.AppendLine("<th style='background-color: #BDBDBD;color: black;text-align: center;' colspan='" & IsMonth.Length & "' style='width:200px'>" & IsYear(HI) & "</th>")
                 Else
@@ -429,11 +430,11 @@ Partial Class EMR_TabularLabResult
                     Else
                         sbheader.AppendLine("<label>" & ArryIsMonth(HI) & " </label></br><span id='spnviewstatus" & HI & "' style='color:red;'></span>")
                     End If
-                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & ArryIsMonth(HI) & "'/>")
+                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(ArryIsMonth(HI)) & "'/>")
                     sbheader.AppendLine("<input type='hidden' id='hdnBMCSlno" & HI & "' value='" & LabDetails1("BMC_SLNO").ToString & "'/> <input type='hidden' id='hdnBMCcount" & HI & "' value='" & LabDetails1("BMC_CNT").ToString & "'/> <input type='hidden' id='hdnMainPdCode" & HI & "' value='" & LabDetails1("PD_CODE").ToString & "'/></td>")
 
                     sbheader.AppendLine("<td>" & Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)) & "")
-                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & ITemCount & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & ITemCount & "' value='" & ArryIsMonth(HI) & "'/></td>")
+                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & ITemCount & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & ITemCount & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(ArryIsMonth(HI)) & "'/></td>")
 
                     If Not IsDBNull(Dr("Tsc_Units")) Then
                         sbheader.AppendLine("<td align='left'>" & Dr("Tsc_Units").ToString & "</td>")
@@ -449,12 +450,12 @@ Partial Class EMR_TabularLabResult
                     For Cnt = 0 To IsYear.Length - 1
                         If IsYear(Cnt) = Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then
                             gen.ConvertToDate(Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)), ResDate, "dd/MM/yyyy hh:mm:ss tt")
-                            Dim LabDetails As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_from_norm<>0 and result='" & Dr.Item("Result") & "'")).FirstOrDefault
+                            Dim LabDetails As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_from_norm<>0 and result='" & Dr.Item("Result").ToString.Replace("'", "''") & "'")).FirstOrDefault
                             If Not IsNothing(LabDetails) Then
                                 PREVALLUE = LabDetails("tsn_from_norm").ToString
                             End If
 
-                            Dim LabDetailsTo As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_to_norm<>0 and result='" & Dr.Item("Result") & "'")).FirstOrDefault
+                            Dim LabDetailsTo As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_to_norm<>0 and result='" & Dr.Item("Result").ToString.Replace("'", "''") & "'")).FirstOrDefault
                             If Not IsNothing(LabDetailsTo) Then
                                 PREVALLUE1 = LabDetailsTo("tsn_to_norm").ToString
                             End If
@@ -464,9 +465,9 @@ Partial Class EMR_TabularLabResult
                                 sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                             Else
                                 If Val(Result) < Val(PREVALLUE) Or Val(Result) > Val(PREVALLUE1) Then
-                                    sbheader.AppendLine("<td align='center' style='color: Red'>" & Val(Result) & "</td>")
+                                    sbheader.AppendLine("<td align='center' style='color: Red'>" & Result & "</td>")
                                 Else
-                                    sbheader.AppendLine("<td align='center'>" & Val(Result) & "</td>")
+                                    sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                                 End If
                             End If
                         Else
@@ -488,6 +489,7 @@ Partial Class EMR_TabularLabResult
             RunScript("SetDatatable();", True)
         Catch ex As Exception
             gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            RunScript(" ShowError('Error', 'The lab results could not be shown');", True)
         End Try
 
     End Sub
@@ -570,7 +572,7 @@ Partial Class EMR_TabularLabResult
         Dim ArrayIstime() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
         Dim arrayReultType() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_descTime"))).Distinct.ToArray()
         Dim arrayDesc() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_desc"))).Distinct.ToArray()
-        Dim arrayPdcode() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("tsc_pdcodesub"))).ToArray()
+        Dim arrayPdcode() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
         SetHead = ""
         FstCol = ""
 
@@ -580,11 +582,11 @@ Partial Class EMR_TabularLabResult
             FstCol = ""
 
             sbheader.AppendLine("<td id='hdnPdDesc" & cnt1 & "' style='width:200px;cursor:Pointer;white-space: pre-wrap;' >" & arrayReultType(cnt1))
-            sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & cnt1 & "' value='" & arrayPdcode(cnt1) & "'/> <input type='hidden' id='hdnPdDesc" & cnt1 & "' value='" & arrayReultType(cnt1) & "'/></td>")
+            sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & cnt1 & "' value='" & arrayPdcode(cnt1) & "'/> <input type='hidden' id='hdnPdDesc" & cnt1 & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayReultType(cnt1)) & "'/></td>")
 
             For Cnt = 0 To ArryIsMonth.Length - 1
-                gen.ConvertToDate(ArrayIstime(Cnt), ResDate, "dd/MM/yyyy hh:mm:ss tt")
-                Dr = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and result is not null") Select row).FirstOrDefault
+                gen.ConvertToDate(ArryIsMonth(Cnt), ResDate, "dd/MM/yyyy")
+                Dr = (From row In DtTes.Select("tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and result is not null") Where CDate(row("BMD_ResultDate")).Date = ResDate Select row).FirstOrDefault
 
 
                 Dim LabDetails1 As DataRow = (From row In DtTes.Select("tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and result is not null") Select row).FirstOrDefault
@@ -610,11 +612,12 @@ Partial Class EMR_TabularLabResult
                 Dim PREVALLUE1 As DataRow
                 Dim PREVALLUE2 As DataRow
                 If Not IsNothing(Dr) Then
-                    PREVALLUE1 = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND pd_code='" & arrayPdcode(cnt1) & "' and tsn_from_norm<>0") Select row).FirstOrDefault
+                    ResDate = Dr("BMD_ResultDate")
+                    PREVALLUE1 = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and tsn_from_norm<>0") Select row).FirstOrDefault
                     If Not IsNothing(PREVALLUE1) Then
                         Bold = PREVALLUE1("tsn_from_norm").ToString
                     End If
-                    PREVALLUE2 = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND pd_code='" & arrayPdcode(cnt1) & "' and tsn_to_norm<>0") Select row).FirstOrDefault
+                    PREVALLUE2 = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and tsn_to_norm<>0") Select row).FirstOrDefault
                     If Not IsNothing(PREVALLUE2) Then
                         Sres = PREVALLUE2("tsn_to_norm").ToString
                     End If
@@ -649,10 +652,11 @@ Partial Class EMR_TabularLabResult
 
     End Sub
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Shared Function LabResultChart(ByVal paramData As Dictionary(Of String, String)) As String
 
         Dim gen As New GenFunction
+        gen.CheckSession()
 
         Dim objInv As New InvestigationBLL
         Dim DtTes As New DataTable
@@ -687,9 +691,9 @@ Partial Class EMR_TabularLabResult
             DtRes = (DtTes.Select(rowfilter)).CopyToDataTable
             If DtRes.Select("").Length > 0 Then
 
-                chartstring.Append("<chart palette='2'  caption='" & paramData.Item("Desc") & "' hovercapbg='FFCCFF' toolTipBorder='FFFF99' divLineColor='FFFFFF' divLineAlpha='80' bgcolor='FFFFFF' showShadow='2' showValues='0' canvasBgColor='FFFFFF' canvasBorderColor='FFFFFF' canvasBorderThickness='1' canvasBaseColor='FFFFFF' zeroPlaneColor='FFFFFF' canvasBaseAlpha='50' divLineIsDashed='0' divLineDashLen='0' divLineDashGap='0' numberPrefix='' numberSuffix='' chartTopMargin='30' chartBottomMargin='40'  chartLeftMargin='40'  chartRightMargin='40' useRoundEdges='2' legendBorderAlpha='1' >")
+                chartstring.Append("<chart palette='2'  caption='" & System.Web.HttpUtility.HtmlAttributeEncode(paramData.Item("Desc")) & "' hovercapbg='FFCCFF' toolTipBorder='FFFF99' divLineColor='FFFFFF' divLineAlpha='80' bgcolor='FFFFFF' showShadow='2' showValues='0' canvasBgColor='FFFFFF' canvasBorderColor='FFFFFF' canvasBorderThickness='1' canvasBaseColor='FFFFFF' zeroPlaneColor='FFFFFF' canvasBaseAlpha='50' divLineIsDashed='0' divLineDashLen='0' divLineDashGap='0' numberPrefix='' numberSuffix='' chartTopMargin='30' chartBottomMargin='40'  chartLeftMargin='40'  chartRightMargin='40' useRoundEdges='2' legendBorderAlpha='1' >")
 
-                dataset = "<dataset seriesName='" & paramData.Item("Desc") & "' color='66FF33'>"
+                dataset = "<dataset seriesName='" & System.Web.HttpUtility.HtmlAttributeEncode(paramData.Item("Desc")) & "' color='66FF33'>"
 
                 'create dataset
                 chartstring.Append("<categories>")
@@ -752,8 +756,10 @@ Partial Class EMR_TabularLabResult
     End Function
 
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Shared Function ChangeViewStatus(ByVal paramData As Dictionary(Of String, String)) As String
+        Dim gen As New GenFunction
+        gen.CheckSession()
 
         Dim objInv As New InvestigationBLL
         Dim BmcCount As String
@@ -831,7 +837,7 @@ Partial Class EMR_TabularLabResult
             If Len(Request.Item("Pd_Code")) > 0 Then
                 Dtproname = objPtBLL.GetProcedureList("", "", "", Session("HoCode"), Request.Item("Pd_Code"), "", False, "O", "", "")
                 If Dtproname.Rows.Count > 0 Then
-                    RunScript("$('#txtMedSearch').val('" & Dtproname.Rows(0).Item("PDC_DESC") & "');", True)
+                    RunScript("$('#txtMedSearch').val('" & System.Web.HttpUtility.JavaScriptStringEncode(Dtproname.Rows(0).Item("PDC_DESC")) & "');", True)
                     hdnPddescFilter.Value = Dtproname.Rows(0).Item("PDC_DESC")
                 End If
 
@@ -860,7 +866,7 @@ Partial Class EMR_TabularLabResult
             RunScript("$('#tdSearch').show();", True)
             RunScript("$('#lbltest').html('Procedure');", True)
             If hdnPddescFilter.Value <> "" Then
-                RunScript("$('#txtMedSearch').val('" & hdnPddescFilter.Value & "');", True)
+                RunScript("$('#txtMedSearch').val('" & System.Web.HttpUtility.JavaScriptStringEncode(hdnPddescFilter.Value) & "');", True)
             End If
 
         End If

@@ -12,7 +12,7 @@ Namespace Cylaza.Mediware.CAS.Domain
             Dim sql As String =
                 "SELECT r.bmd_coll, r.bmd_coll AS bmd_resultdate, to_char(r.bmd_coll, 'YYYY') AS bmd_year," &
                 " r.pd_code, r.tsc_pdcodesub, p.pdc_desc," &
-                " p.pdc_desc || ' ' || to_char(r.bmd_coll, 'DD/MM/YYYY HH12:MI:SS AM') AS pdc_desctime," &
+                " coalesce(s.alias_name, p.pdc_desc) AS pdc_desctime," &
                 " coalesce(s.alias_name, p.pdc_desc) AS alias_name, coalesce(s.pro_dr_order, 0) AS prodrorder," &
                 " coalesce(r.tsc_result, r.tsn_result::text) AS result, r.tsc_result, r.tsn_result, r.tsc_normal," &
                 " r.tsn_from_norm, r.tsn_to_norm, coalesce(r.tsc_normal, r.tsn_from_norm || ' - ' || r.tsn_to_norm) AS normal," &
