@@ -569,7 +569,6 @@ Partial Class EMR_TabularLabResult
         sbheader.AppendLine("</tr>")
 
         Dim ArryIsMonth() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
-        Dim ArrayIstime() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
         Dim arrayReultType() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_descTime"))).Distinct.ToArray()
         Dim arrayDesc() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_desc"))).Distinct.ToArray()
         Dim arrayPdcode() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
