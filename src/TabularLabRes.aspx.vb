@@ -21,8 +21,6 @@ Partial Class EMR_TabularLabResult
         Dim objInv As New InvestigationBLL
         Dim DtTes As New DataTable
 
-        Dim DtReqSlno As New DataTable
-
         Dim ArrayHeader As String()
         Dim HI As Integer
 
@@ -30,13 +28,11 @@ Partial Class EMR_TabularLabResult
         Dim ResDate As Date
         Dim Dr As DataRow
         Dim FlDte As Date
-        Dim IsMax(100) As String
         Dim TnDte As Date
         Dim Cnt As Integer
         Dim Result As String
         Dim Sres As String
         Dim Bold As String
-        Dim sb As New StringBuilder
         Dim sbheader As New StringBuilder
 
         Dim gen As New GenFunction
@@ -44,8 +40,6 @@ Partial Class EMR_TabularLabResult
         SetHead = ""
         Dim FstCol As String
         FstCol = ""
-        Dim hCnt As Integer
-        hCnt = 0
         Dim ii As Integer = 1
 
         'Check whether all results are included
@@ -114,7 +108,6 @@ Partial Class EMR_TabularLabResult
                     sbheader.AppendLine("<th style='text-align: center;' colspan='" & IsMonth.Length & "' >" & IsYear(HI) & "</th>")
                 End If
 
-                SetHead = IsYear(HI)
             Next
             For cntHead = 0 To cntProCode
                 sbheader.AppendLine("<td style='text-align: center;width:4%;'  ></td>")
@@ -144,7 +137,6 @@ Partial Class EMR_TabularLabResult
 
             IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
             Dim ArryIsMonth() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
-            Dim arrayResultType() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_desc"))).Distinct.ToArray()
             Dim arrayPdcode() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
 
             SetHead = ""
@@ -306,14 +298,11 @@ Partial Class EMR_TabularLabResult
         Dim objInv As New InvestigationBLL
         Dim DtTes As New DataTable
 
-        Dim DtReqSlno As New DataTable
-
         Dim ArrayHeader As String()
         Dim HI As Integer
 
         Dim Dr As DataRow
         Dim FlDte As Date
-        Dim IsMax(100) As String
         Dim TnDte As Date
         Dim ResDate As Date
         Dim Cnt As Integer
@@ -321,12 +310,6 @@ Partial Class EMR_TabularLabResult
         Dim sbheader As New StringBuilder
 
         Dim gen As New GenFunction
-        Dim SetHead As String
-        SetHead = ""
-        Dim FstCol As String
-        FstCol = ""
-        Dim hCnt As Integer
-        hCnt = 0
 
         'Figure out the dates to query for using the date range / month drop downs
         Try
@@ -351,7 +334,6 @@ Partial Class EMR_TabularLabResult
 
             Dim IsYear() As String
             Dim IsMonth() As String
-            Dim cntProCodes As Integer = 0
 
             IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
 
@@ -379,7 +361,6 @@ Partial Class EMR_TabularLabResult
                     sbheader.AppendLine("<th style='background-color: #BDBDBD;color: black;text-align: center;' colspan='" & IsMonth.Length & "' >" & IsYear(HI) & "</th>")
                 End If
 
-                SetHead = IsYear(HI)
             Next
             sbheader.AppendLine("</tr>")
             sbheader.AppendLine("<tr class='HeadPro' style='background-color: rgb(194, 222, 238)'> ")
@@ -401,12 +382,8 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("<tbody>")
 
             IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
-            cntProCodes = IsYear.Count
             Dim ArryIsMonth() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
-            Dim arrayResultType() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_desc"))).Distinct.ToArray()
             Dim arrayPdcode() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
-            SetHead = ""
-            FstCol = ""
 
 
             For HI = 0 To ArryIsMonth.Length - 1
@@ -478,7 +455,6 @@ Partial Class EMR_TabularLabResult
                     sbheader.AppendLine("</tr>")
                     ITemCount = ITemCount + 1
                 Next
-                SetHead = ArryIsMonth(HI)
             Next
 
             sbheader.AppendLine("</tbody>")
@@ -504,15 +480,12 @@ Partial Class EMR_TabularLabResult
         Dim objInv As New InvestigationBLL
         Dim DtTes As New DataTable
 
-        Dim DtReqSlno As New DataTable
-
         Dim ArrayHeader As String()
         Dim HI As Integer
 
         Dim ResDate As Date
         Dim Dr As DataRow
         Dim FlDte As Date
-        Dim IsMax(100) As String
         Dim TnDte As Date
         Dim Cnt As Integer
         Dim Result As String
@@ -525,8 +498,6 @@ Partial Class EMR_TabularLabResult
         SetHead = ""
         Dim FstCol As String
         FstCol = ""
-        Dim hCnt As Integer
-        hCnt = 0
 
         'Figure out the dates to query for using the date range / month drop downs
         gen.ConvertToDate(TxtFromDate.Value, FlDte, "dd/MM/yyyy")
@@ -555,7 +526,6 @@ Partial Class EMR_TabularLabResult
         For HI = 0 To IsYear.Length - 1
             IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("MMM - d", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
             sbheader.AppendLine("<th style='background-color: rgb(39, 147, 246);color: white;text-align: center;' colspan='" & IsMonth.Length & "' style='width:200px'>" & IsYear(HI) & "</th>")
-            SetHead = IsYear(HI)
         Next
         sbheader.AppendLine("</tr>")
         sbheader.AppendLine("<tr >")
@@ -570,7 +540,6 @@ Partial Class EMR_TabularLabResult
 
         Dim ArryIsMonth() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
         Dim arrayReultType() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_descTime"))).Distinct.ToArray()
-        Dim arrayDesc() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_desc"))).Distinct.ToArray()
         Dim arrayPdcode() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
         SetHead = ""
         FstCol = ""
