@@ -31,8 +31,8 @@ Partial Class EMR_TabularLabResult
         Dim TnDte As Date
         Dim Cnt As Integer
         Dim Result As String
-        Dim Sres As String
-        Dim Bold As String
+        Dim NormalTo As String
+        Dim NormalFrom As String
         Dim sbheader As New StringBuilder
 
         Dim gen As New GenFunction
@@ -135,15 +135,15 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("</thead>")
             sbheader.AppendLine("<tbody>")
 
-            IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
-            Dim ArryIsMonth() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
+            Dim arrayCollTime() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            Dim arrayTestName() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
             Dim arrayPdcode() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
 
             SetHead = ""
             FstCol = ""
 
 
-            For HI = 0 To ArryIsMonth.Length - 1
+            For HI = 0 To arrayTestName.Length - 1
                 sbheader.AppendLine("<tr class='Procedure'>")
                 SetHead = ""
                 FstCol = ""
@@ -157,15 +157,15 @@ Partial Class EMR_TabularLabResult
                 sbheader.AppendLine("<td id='hdnPdDesc" & HI & "' style='width:200px;cursor ointer;white-space:normal;word-break: break-word;' >")
 
                 If Not IsNothing(LabDetails) AndAlso Not IsDBNull(LabDetails("doc_name")) Then
-                    sbheader.AppendLine("<label>" & ArryIsMonth(HI) & "</label></br><span id='spnviewstatus" & HI & "' style='color:red;'>" & "(Viewed by Dr." & LabDetails("doc_name") & " )</span>")
+                    sbheader.AppendLine("<label>" & arrayTestName(HI) & "</label></br><span id='spnviewstatus" & HI & "' style='color:red;'>" & "(Viewed by Dr." & LabDetails("doc_name") & " )</span>")
                 Else
-                    sbheader.AppendLine("<label>" & ArryIsMonth(HI) & " </label></br><span id='spnviewstatus" & HI & "' style='color:red;'></span>")
+                    sbheader.AppendLine("<label>" & arrayTestName(HI) & " </label></br><span id='spnviewstatus" & HI & "' style='color:red;'></span>")
                 End If
-                sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(ArryIsMonth(HI)) & "'/></td>")
+                sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayTestName(HI)) & "'/></td>")
                 DtLabNormal = New DataTable
                 Dim objLab As New LabResultBLL
-                For Cnt = 0 To IsYear.Length - 1
-                    gen.ConvertToDate(IsYear(Cnt), ResDate, "dd/MM/yyyy hh:mm:ss tt")
+                For Cnt = 0 To arrayCollTime.Length - 1
+                    gen.ConvertToDate(arrayCollTime(Cnt), ResDate, "dd/MM/yyyy hh:mm:ss tt")
                     Dr = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and result is not null") Select row).FirstOrDefault
                     Dim drd() As DataRow = DtTes.Select("tsc_pdcodesub='" & arrayPdcode(HI) & "' and result is not null")
                     Dim LabDetails1 = (From row In drd Select row).FirstOrDefault
@@ -247,36 +247,36 @@ Partial Class EMR_TabularLabResult
                         Else
                             sbheader.AppendLine("<td>")
                         End If
-                        SetHead = IsYear(Cnt)
+                        SetHead = arrayCollTime(Cnt)
                     End If
-                    Bold = ""
-                    Sres = ""
+                    NormalFrom = ""
+                    NormalTo = ""
                     If Not IsNothing(Dr) Then
-                        Bold = Dr("TSN_FROM_NORM").ToString
-                        Sres = Dr("TSN_TO_NORM").ToString
+                        NormalFrom = Dr("TSN_FROM_NORM").ToString
+                        NormalTo = Dr("TSN_TO_NORM").ToString
                         Result = Dr("Result").ToString
                         If Result.IndexOf("%") > 0 Then
                             sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                         Else
-                            If Val(Result) < Val(Bold) Or Val(Result) > Val(Sres) Then
+                            If Val(Result) < Val(NormalFrom) Or Val(Result) > Val(NormalTo) Then
                                 sbheader.AppendLine("<td align='center' style='color: Red'>" & Result & "</td>")
                             Else
                                 sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                             End If
                         End If
-                        SetHead = IsYear(Cnt)
+                        SetHead = arrayCollTime(Cnt)
                     Else
                         sbheader.AppendLine("<td></td>")
                         If FstCol = "" And SetHead = "" Then
                             sbheader.AppendLine("<td></td>")
                             sbheader.AppendLine("<td></td>")
                         End If
-                        SetHead = IsYear(Cnt)
+                        SetHead = arrayCollTime(Cnt)
                     End If
 
 
                 Next
-                FstCol = ArryIsMonth(HI)
+                FstCol = arrayTestName(HI)
                 For cntHead = 0 To cntProCode
                     sbheader.AppendLine("<td></td>")
                 Next
@@ -381,18 +381,18 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("</thead>")
             sbheader.AppendLine("<tbody>")
 
-            IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
-            Dim ArryIsMonth() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
+            Dim arrayDay() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            Dim arrayTestName() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
             Dim arrayPdcode() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
 
 
-            For HI = 0 To ArryIsMonth.Length - 1
+            For HI = 0 To arrayTestName.Length - 1
                 Dim LabDetails1 As DataRow = (From row In DtTes.Select("tsc_pdcodesub='" & arrayPdcode(HI) & "' and result is not null") Select row).FirstOrDefault
                 Dim LabDetails2 As DataRow = (From row In DtTes.Select("tsc_pdcodesub='" & arrayPdcode(HI) & "' and result is not null") Select row).FirstOrDefault
 
 
-                Dim PREVALLUE As String = ""
-                Dim PREVALLUE1 As String = ""
+                Dim NormalFrom As String = ""
+                Dim NormalTo As String = ""
                 Dim ITemCount As Integer = 0
 
                 '--------Result Loop
@@ -403,15 +403,15 @@ Partial Class EMR_TabularLabResult
                     End If
                     sbheader.AppendLine("<td id='tdPdDesc" & HI & ITemCount & "' style='width:200px;cursor:Pointer;white-space: normal;word-break: break-word;' >")
                     If Not IsDBNull(LabDetails2("doc_name")) Then
-                        sbheader.AppendLine("<label>" & ArryIsMonth(HI) & "</label></br><span id='spnviewstatus" & HI & "' style='color:red;'>" & "(Viewed by Dr." & LabDetails2("doc_name") & " )</span>")
+                        sbheader.AppendLine("<label>" & arrayTestName(HI) & "</label></br><span id='spnviewstatus" & HI & "' style='color:red;'>" & "(Viewed by Dr." & LabDetails2("doc_name") & " )</span>")
                     Else
-                        sbheader.AppendLine("<label>" & ArryIsMonth(HI) & " </label></br><span id='spnviewstatus" & HI & "' style='color:red;'></span>")
+                        sbheader.AppendLine("<label>" & arrayTestName(HI) & " </label></br><span id='spnviewstatus" & HI & "' style='color:red;'></span>")
                     End If
-                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(ArryIsMonth(HI)) & "'/>")
+                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayTestName(HI)) & "'/>")
                     sbheader.AppendLine("<input type='hidden' id='hdnBMCSlno" & HI & "' value='" & LabDetails1("BMC_SLNO").ToString & "'/> <input type='hidden' id='hdnBMCcount" & HI & "' value='" & LabDetails1("BMC_CNT").ToString & "'/> <input type='hidden' id='hdnMainPdCode" & HI & "' value='" & LabDetails1("PD_CODE").ToString & "'/></td>")
 
                     sbheader.AppendLine("<td>" & Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)) & "")
-                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & ITemCount & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & ITemCount & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(ArryIsMonth(HI)) & "'/></td>")
+                    sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & ITemCount & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & ITemCount & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayTestName(HI)) & "'/></td>")
 
                     If Not IsDBNull(Dr("Tsc_Units")) Then
                         sbheader.AppendLine("<td align='left'>" & Dr("Tsc_Units").ToString & "</td>")
@@ -424,24 +424,24 @@ Partial Class EMR_TabularLabResult
                         sbheader.AppendLine("<td></td>")
                     End If
 
-                    For Cnt = 0 To IsYear.Length - 1
-                        If IsYear(Cnt) = Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then
+                    For Cnt = 0 To arrayDay.Length - 1
+                        If arrayDay(Cnt) = Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then
                             gen.ConvertToDate(Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)), ResDate, "dd/MM/yyyy hh:mm:ss tt")
                             Dim LabDetails As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_from_norm<>0 and result='" & Dr.Item("Result").ToString.Replace("'", "''") & "'")).FirstOrDefault
                             If Not IsNothing(LabDetails) Then
-                                PREVALLUE = LabDetails("tsn_from_norm").ToString
+                                NormalFrom = LabDetails("tsn_from_norm").ToString
                             End If
 
                             Dim LabDetailsTo As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_to_norm<>0 and result='" & Dr.Item("Result").ToString.Replace("'", "''") & "'")).FirstOrDefault
                             If Not IsNothing(LabDetailsTo) Then
-                                PREVALLUE1 = LabDetailsTo("tsn_to_norm").ToString
+                                NormalTo = LabDetailsTo("tsn_to_norm").ToString
                             End If
 
                             Result = Dr("Result").ToString
                             If Result.IndexOf("%") > 0 Then
                                 sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                             Else
-                                If Val(Result) < Val(PREVALLUE) Or Val(Result) > Val(PREVALLUE1) Then
+                                If Val(Result) < Val(NormalFrom) Or Val(Result) > Val(NormalTo) Then
                                     sbheader.AppendLine("<td align='center' style='color: Red'>" & Result & "</td>")
                                 Else
                                     sbheader.AppendLine("<td align='center'>" & Result & "</td>")
@@ -489,8 +489,8 @@ Partial Class EMR_TabularLabResult
         Dim TnDte As Date
         Dim Cnt As Integer
         Dim Result As String
-        Dim Sres As String
-        Dim Bold As String
+        Dim NormalTo As String
+        Dim NormalFrom As String
         Dim sbheader As New StringBuilder
 
         Dim gen As New GenFunction
@@ -538,22 +538,22 @@ Partial Class EMR_TabularLabResult
         Next
         sbheader.AppendLine("</tr>")
 
-        Dim ArryIsMonth() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
-        Dim arrayReultType() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_descTime"))).Distinct.ToArray()
+        Dim arrayDay() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+        Dim arrayTestName() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_descTime"))).Distinct.ToArray()
         Dim arrayPdcode() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
         SetHead = ""
         FstCol = ""
 
-        For cnt1 = 0 To arrayReultType.Length - 1
+        For cnt1 = 0 To arrayTestName.Length - 1
             sbheader.AppendLine("<tr class='Procedure'>")
             SetHead = ""
             FstCol = ""
 
-            sbheader.AppendLine("<td id='hdnPdDesc" & cnt1 & "' style='width:200px;cursor:Pointer;white-space: pre-wrap;' >" & arrayReultType(cnt1))
-            sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & cnt1 & "' value='" & arrayPdcode(cnt1) & "'/> <input type='hidden' id='hdnPdDesc" & cnt1 & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayReultType(cnt1)) & "'/></td>")
+            sbheader.AppendLine("<td id='hdnPdDesc" & cnt1 & "' style='width:200px;cursor:Pointer;white-space: pre-wrap;' >" & arrayTestName(cnt1))
+            sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & cnt1 & "' value='" & arrayPdcode(cnt1) & "'/> <input type='hidden' id='hdnPdDesc" & cnt1 & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayTestName(cnt1)) & "'/></td>")
 
-            For Cnt = 0 To ArryIsMonth.Length - 1
-                gen.ConvertToDate(ArryIsMonth(Cnt), ResDate, "dd/MM/yyyy")
+            For Cnt = 0 To arrayDay.Length - 1
+                gen.ConvertToDate(arrayDay(Cnt), ResDate, "dd/MM/yyyy")
                 Dr = (From row In DtTes.Select("tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and result is not null") Where CDate(row("BMD_ResultDate")).Date = ResDate Select row).FirstOrDefault
 
 
@@ -573,43 +573,43 @@ Partial Class EMR_TabularLabResult
                         sbheader.AppendLine("<td></td>")
                     End If
 
-                    SetHead = ArryIsMonth(Cnt)
+                    SetHead = arrayDay(Cnt)
                 End If
-                Bold = ""
-                Sres = ""
-                Dim PREVALLUE1 As DataRow
-                Dim PREVALLUE2 As DataRow
+                NormalFrom = ""
+                NormalTo = ""
+                Dim NormalFromRow As DataRow
+                Dim NormalToRow As DataRow
                 If Not IsNothing(Dr) Then
                     ResDate = Dr("BMD_ResultDate")
-                    PREVALLUE1 = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and tsn_from_norm<>0") Select row).FirstOrDefault
-                    If Not IsNothing(PREVALLUE1) Then
-                        Bold = PREVALLUE1("tsn_from_norm").ToString
+                    NormalFromRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and tsn_from_norm<>0") Select row).FirstOrDefault
+                    If Not IsNothing(NormalFromRow) Then
+                        NormalFrom = NormalFromRow("tsn_from_norm").ToString
                     End If
-                    PREVALLUE2 = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and tsn_to_norm<>0") Select row).FirstOrDefault
-                    If Not IsNothing(PREVALLUE2) Then
-                        Sres = PREVALLUE2("tsn_to_norm").ToString
+                    NormalToRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(cnt1) & "' and tsn_to_norm<>0") Select row).FirstOrDefault
+                    If Not IsNothing(NormalToRow) Then
+                        NormalTo = NormalToRow("tsn_to_norm").ToString
                     End If
 
                     Result = Dr("Result").ToString
 
-                    If Val(Result) < Val(Bold) Or Val(Result) > Val(Sres) Then
+                    If Val(Result) < Val(NormalFrom) Or Val(Result) > Val(NormalTo) Then
                         sbheader.AppendLine("<td align='center' style='color: Red'>" & Result & "</td>")
                     Else
                         sbheader.AppendLine("<td align='center'>" & Result & "</td>")
                     End If
-                    SetHead = ArryIsMonth(Cnt)
+                    SetHead = arrayDay(Cnt)
                 Else
                     sbheader.AppendLine("<td></td>")
                     If FstCol = "" And SetHead = "" Then
                         sbheader.AppendLine("<td></td>")
                         sbheader.AppendLine("<td></td>")
                     End If
-                    SetHead = ArryIsMonth(Cnt)
+                    SetHead = arrayDay(Cnt)
                 End If
 
 
             Next
-            FstCol = arrayReultType(cnt1)
+            FstCol = arrayTestName(cnt1)
             sbheader.AppendLine("</tr>")
         Next
 
