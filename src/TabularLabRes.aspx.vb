@@ -74,8 +74,8 @@ Partial Class EMR_TabularLabResult
             Dim IsMonth() As String
             Dim cntProCode As Integer = 0
 
-            IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
-            IsMonth = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("d MMM hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            IsYear = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("yyyy", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
+            IsMonth = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("d MMM hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
 
             If IsMonth.Length < 6 Then
                 cntProCode = Val(Request.Item("Count"))
@@ -101,7 +101,7 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("<th >Test </th>")
             sbheader.AppendLine("<th  colspan='2'> Year  </th>")
             For HI = 0 To IsYear.Length - 1
-                IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("MMM - d hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+                IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select CDate(row.Item("bmd_coll")).ToString("MMM - d hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
                 If Request("tblsize") = "min" Then
                     sbheader.AppendLine("<th style='text-align: center;' colspan='" & IsMonth.Length & "' style='width:200px'>" & IsYear(HI) & "</th>")
                 Else
@@ -123,7 +123,7 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("<th align='center' >Normal Value</th>")
 
 
-            ArrayHeader = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("d MMM hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            ArrayHeader = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("d MMM hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
             For HI = 0 To ArrayHeader.Length - 1
                 sbheader.AppendLine("<th style='white-space: normal;text-align: center;' >" & ArrayHeader(HI) & "</th>")
             Next
@@ -135,7 +135,7 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("</thead>")
             sbheader.AppendLine("<tbody>")
 
-            Dim arrayCollTime() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            Dim arrayCollTime() As String = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
             Dim arrayTestName() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
             Dim arrayPdcode() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
 
@@ -335,7 +335,7 @@ Partial Class EMR_TabularLabResult
             Dim IsYear() As String
             Dim IsMonth() As String
 
-            IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            IsYear = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("yyyy", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
 
 
             sbheader.AppendLine("<div id='DivTables' Style='height: 100px;overflow:hidden;' class='Clshide'>")
@@ -354,7 +354,7 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("<th style='background-color: #BDBDBD;color: black;text-align: center;' colspan='2'>Test </th>")
             sbheader.AppendLine("<th  colspan='2' style='background-color: #BDBDBD;color: black;text-align: center;'> Year  </th>")
             For HI = 0 To IsYear.Length - 1
-                IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("MMM - d", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+                IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select CDate(row.Item("bmd_coll")).ToString("MMM - d", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
                 If Request("tblsize") = "min" Then
                     sbheader.AppendLine("<th style='background-color: #BDBDBD;color: black;text-align: center;' colspan='" & IsMonth.Length & "' style='width:200px'>" & IsYear(HI) & "</th>")
                 Else
@@ -372,7 +372,7 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("<th align='center'>Unit</th>")
             sbheader.AppendLine("<th align='center'>Normal Value</th>")
 
-            ArrayHeader = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("d MMM yyyy ", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            ArrayHeader = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("d MMM yyyy ", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
             For HI = 0 To ArrayHeader.Length - 1
                 sbheader.AppendLine("<th style='white-space: normal;text-align: center;' >" & ArrayHeader(HI) & "</th>")
             Next
@@ -381,7 +381,7 @@ Partial Class EMR_TabularLabResult
             sbheader.AppendLine("</thead>")
             sbheader.AppendLine("<tbody>")
 
-            Dim arrayDay() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            Dim arrayDay() As String = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
             Dim arrayTestName() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("alias_name"))).Distinct.ToArray()
             Dim arrayPdcode() As String = (From row In DtTes.Rows Order By row("ProDrOrder"), row("alias_name") Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
 
@@ -410,7 +410,7 @@ Partial Class EMR_TabularLabResult
                     sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayTestName(HI)) & "'/>")
                     sbheader.AppendLine("<input type='hidden' id='hdnBMCSlno" & HI & "' value='" & LabDetails1("BMC_SLNO").ToString & "'/> <input type='hidden' id='hdnBMCcount" & HI & "' value='" & LabDetails1("BMC_CNT").ToString & "'/> <input type='hidden' id='hdnMainPdCode" & HI & "' value='" & LabDetails1("PD_CODE").ToString & "'/></td>")
 
-                    sbheader.AppendLine("<td>" & Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)) & "")
+                    sbheader.AppendLine("<td>" & CDate(Dr("BMD_ResultDate")).ToString("hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture) & "")
                     sbheader.AppendLine("<input type='hidden' id='hdnPdcode" & HI & ITemCount & "' value='" & arrayPdcode(HI) & "'/> <input type='hidden' id='hdnPdDesc" & HI & ITemCount & "' value='" & System.Web.HttpUtility.HtmlAttributeEncode(arrayTestName(HI)) & "'/></td>")
 
                     If Not IsDBNull(Dr("Tsc_Units")) Then
@@ -425,8 +425,8 @@ Partial Class EMR_TabularLabResult
                     End If
 
                     For Cnt = 0 To arrayDay.Length - 1
-                        If arrayDay(Cnt) = Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) Then
-                            gen.ConvertToDate(Convert.ToString(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)), ResDate, "dd/MM/yyyy hh:mm:ss tt")
+                        If arrayDay(Cnt) = CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) Then
+                            gen.ConvertToDate(CDate(Dr("BMD_ResultDate")).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture), ResDate, "dd/MM/yyyy hh:mm:ss tt")
                             Dim LabDetails As DataRow = (From row In DtTes.Select("BMD_ResultDate='" & ResDate & "' AND tsc_pdcodesub='" & arrayPdcode(HI) & "' and tsn_from_norm<>0 and result='" & Dr.Item("Result").ToString.Replace("'", "''") & "'")).FirstOrDefault
                             If Not IsNothing(LabDetails) Then
                                 NormalFrom = LabDetails("tsn_from_norm").ToString
@@ -515,7 +515,7 @@ Partial Class EMR_TabularLabResult
         Dim IsMonth() As String
 
 
-        IsYear = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+        IsYear = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("yyyy", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
 
 
         sbheader.AppendLine("<div id='DivTables' Style='height: 100px;overflow:hidden;'>")
@@ -524,7 +524,7 @@ Partial Class EMR_TabularLabResult
         sbheader.AppendLine("<th style='background-color: rgb(39, 147, 246);color: white'>Test </th>")
         sbheader.AppendLine("<th  colspan='2' style='background-color: rgb(39, 147, 246);color: white'> Year  </th>")
         For HI = 0 To IsYear.Length - 1
-            IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("MMM - d", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+            IsMonth = (From row In DtTes.Select("Bmd_Year='" & IsYear(HI) & "'") Select CDate(row.Item("bmd_coll")).ToString("MMM - d", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
             sbheader.AppendLine("<th style='background-color: rgb(39, 147, 246);color: white;text-align: center;' colspan='" & IsMonth.Length & "' style='width:200px'>" & IsYear(HI) & "</th>")
         Next
         sbheader.AppendLine("</tr>")
@@ -532,13 +532,13 @@ Partial Class EMR_TabularLabResult
         sbheader.AppendLine("<td style='background-color: rgb(194, 222, 238)' >Date</td>")
         sbheader.AppendLine("<td align='center' style='background-color: rgb(194, 222, 238)' >Unit</td>")
         sbheader.AppendLine("<td align='center' style='background-color: rgb(194, 222, 238)'>Normal Value</td>")
-        ArrayHeader = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("d MMM", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+        ArrayHeader = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("d MMM", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
         For HI = 0 To ArrayHeader.Length - 1
             sbheader.AppendLine("<td style='background-color: rgb(194, 222, 238);white-space: normal;text-align: center;' >" & ArrayHeader(HI) & "</td>")
         Next
         sbheader.AppendLine("</tr>")
 
-        Dim arrayDay() As String = (From row In DtTes.Rows Select Convert.ToString(CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))).Distinct.ToArray()
+        Dim arrayDay() As String = (From row In DtTes.Rows Select CDate(row.Item("bmd_coll")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)).Distinct.ToArray()
         Dim arrayTestName() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("pdc_descTime"))).Distinct.ToArray()
         Dim arrayPdcode() As String = (From row In DtTes.Rows Select Convert.ToString(row.Item("tsc_pdcodesub"))).Distinct.ToArray()
         SetHead = ""
@@ -785,11 +785,10 @@ Partial Class EMR_TabularLabResult
         Else
             gen.CheckSession()
         End If
-        Dim ResourceDto = New HospitalSettingsDto
-        Dim ResourceBLL = New SettingsBLL()
-        ResourceDto = ResourceBLL.GetHospitalSettings()
-        Dim objPtBLL As New Cylaza.Mediware.CAS.Domain.InPatientBLL
-        Dim Dtproname As New DataTable
+        Dim objSettingsBLL = New SettingsBLL()
+        Dim HospitalSettings = objSettingsBLL.GetHospitalSettings()
+        Dim objPtBLL As New InPatientBLL
+        Dim Dtproname As DataTable
 
         If Not IsPostBack Then
             ''First Time Load form Details
@@ -812,13 +811,13 @@ Partial Class EMR_TabularLabResult
                 hdnPdcodeFilter.Value = Request.Item("Pd_Code")
             End If
 
-            If ResourceDto.ShowTimeWiseTabresult Then
+            If HospitalSettings.ShowTimeWiseTabresult Then
                 TabularResultDateWIse()
             Else
                 TabularResult()
             End If
         End If
-        If ResourceDto.ShowTimeWiseTabresult Then
+        If HospitalSettings.ShowTimeWiseTabresult Then
             _showdatewiseresult = True
         Else
             _showdatewiseresult = False
