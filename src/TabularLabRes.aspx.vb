@@ -154,7 +154,7 @@ Partial Class EMR_TabularLabResult
                 Dim drs() As DataRow = DtTes.Select("tsc_pdcodesub='" & arrayPdcode(HI) & "' and result is not null")
                 Dim LabDetails = (From row In drs Select row).FirstOrDefault
 
-                sbheader.AppendLine("<td id='hdnPdDesc" & HI & "' style='width:200px;cursor ointer;white-space:normal;word-break: break-word;' >")
+                sbheader.AppendLine("<td id='hdnPdDesc" & HI & "' style='width:200px;cursor:pointer;white-space:normal;word-break: break-word;' >")
 
                 If Not IsNothing(LabDetails) AndAlso Not IsDBNull(LabDetails("doc_name")) Then
                     sbheader.AppendLine("<label>" & arrayTestName(HI) & "</label></br><span id='spnviewstatus" & HI & "' style='color:red;'>" & "(Viewed by Dr." & LabDetails("doc_name") & " )</span>")
